@@ -7,9 +7,6 @@ Namespace ExportClasses.FeeStructures
         Public Property FeeInputName As String
     End Class
 
-    ''' <summary>
-    ''' The fee structures chosen for export, and the fee inputs that their items use.
-    ''' </summary>
     Public Class FeeSetupExport
         Public Property FeeInputs As List(Of FeeInputExport)
         Public Property FeeStructures As List(Of FeeStructureEntity)

@@ -7,9 +7,6 @@ Namespace POCO
         Public Property FeeStructureName As String
     End Class
 
-    ''' <summary>
-    ''' A fee item as the edit forms save it; it carries the entity's members.
-    ''' </summary>
     Public Class FeeItem
         Inherits FeeItemEntity
     End Class
@@ -78,9 +75,6 @@ Namespace POCO
         Public Property ValidationItems As New List(Of ValidationItem)
     End Class
 
-    ''' <summary>
-    ''' One entry of a selection list.
-    ''' </summary>
     Public Class SelectionItem
         Public Property Id As Integer
         Public Property Text As String

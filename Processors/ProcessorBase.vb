@@ -1,6 +1,6 @@
 ''' <summary>
-''' Holds the connection string and the data helpers that every processor uses. The records
-''' database is a SQLite file made from Schema.sql.
+''' Holds the connection string of the records database (a SQLite file made from Schema.sql) and
+''' the data helpers that every processor uses.
 ''' </summary>
 Public MustInherit Class ProcessorBase
 
@@ -24,7 +24,7 @@ Public MustInherit Class ProcessorBase
         End Using
     End Function
 
-    Protected Sub Execute(sql As String, Optional param As Object = Nothing)
+    Protected Sub Execute(sql As String, param As Object)
         Using connection = Open()
             connection.Execute(sql, param)
         End Using
@@ -36,9 +36,6 @@ Public MustInherit Class ProcessorBase
         End Using
     End Function
 
-    ''' <summary>
-    ''' True when the query finds a row.
-    ''' </summary>
     Protected Function Exists(sql As String, param As Object) As Boolean
         Return Scalar(Of Boolean)("SELECT EXISTS (" & sql & ")", param)
     End Function
@@ -51,14 +48,12 @@ Public MustInherit Class ProcessorBase
     End Function
 
     ''' <summary>
-    ''' Id and Text rows of the query, with the criteria as its parameters; headed by an entry of
-    ''' Id 0 when the criteria asks for one.
+    ''' The query's Id and Text rows, with the criteria as parameters; headed by an entry of Id 0
+    ''' when the criteria asks for one.
     ''' </summary>
     Protected Function ForSelection(sql As String, criteria As SelectionCriteria) As List(Of SelectionItem)
         Dim returnValue = Query(Of SelectionItem)(sql, criteria)
-        If criteria.IncludeInitialEntry Then
-            returnValue.Insert(0, New SelectionItem With {.Id = 0, .Text = If(criteria.InitialEntryText, "")})
-        End If
+        If criteria.IncludeInitialEntry Then returnValue.Insert(0, New SelectionItem With {.Text = If(criteria.InitialEntryText, "")})
         Return returnValue
     End Function
 

@@ -17,9 +17,7 @@ Public Class ReceiptProcessor
         MyBase.New(connectionString)
     End Sub
 
-    ''' <summary>
-    ''' Inserts the item when id is 0 and returns the new id; else updates the row of that id.
-    ''' </summary>
+    ''' <summary>Inserts the item when id is 0 and returns the new id; else updates the row of that id.</summary>
     Private Function Save(table As String, id As Integer, item As Object, ParamArray columns As String()) As Integer
         If id = 0 Then
             Return CInt(Insert($"INSERT INTO {table} ({String.Join(", ", columns)}) VALUES (@{String.Join(", @", columns)})", item))
@@ -28,14 +26,14 @@ Public Class ReceiptProcessor
         Return id
     End Function
 
-    ''' <summary>
-    ''' True when a row other than the excluded one has the value in the column, ignoring case.
-    ''' </summary>
+    ''' <summary>True when a row other than the excluded one has the value in the column, ignoring case.</summary>
     Private Function IsUsed(table As String, column As String, value As String, idToExclude As Integer) As Boolean
         Return Exists($"SELECT 1 FROM {table} WHERE {column} = @value COLLATE NOCASE AND {table}Id <> @idToExclude", New With {value, idToExclude})
     End Function
 
-#Region " Cash Drawers "
+    Private Sub Delete(table As String, id As Integer)
+        Execute($"DELETE FROM {table} WHERE {table}Id = @id", New With {id})
+    End Sub
 
     Public Sub SaveCashDrawer(cashDrawer As CashDrawer)
         cashDrawer.CashDrawerId = Save("CashDrawer", cashDrawer.CashDrawerId, cashDrawer, "CashDrawerName", "IsActive")
@@ -49,17 +47,13 @@ Public Class ReceiptProcessor
         Return ForSelection("SELECT CashDrawerId AS Id, CashDrawerName AS Text FROM CashDrawer WHERE @IncludeInactive OR IsActive ORDER BY Text", criteria)
     End Function
 
-    Public Function IsCashDrawerNameUsed(cashDrawerNameToCheck As String, cashDrawerIdToExclude As Integer) As Boolean
-        Return IsUsed("CashDrawer", "CashDrawerName", cashDrawerNameToCheck, cashDrawerIdToExclude)
+    Public Function IsCashDrawerNameUsed(name As String, idToExclude As Integer) As Boolean
+        Return IsUsed("CashDrawer", "CashDrawerName", name, idToExclude)
     End Function
 
     Public Sub DeleteCashDrawer(cashDrawerId As Integer)
-        Execute("DELETE FROM CashDrawer WHERE CashDrawerId = @cashDrawerId", New With {cashDrawerId})
+        Delete("CashDrawer", cashDrawerId)
     End Sub
-
-#End Region
-
-#Region " Fee Structures and Items "
 
     Public Sub SaveFeeStructure(feeStructure As FeeStructure)
         feeStructure.FeeStructureId = Save("FeeStructure", feeStructure.FeeStructureId, feeStructure, "FeeStructureName")
@@ -69,17 +63,15 @@ Public Class ReceiptProcessor
         Return Query(Of FeeStructure)("SELECT * FROM FeeStructure ORDER BY FeeStructureName")
     End Function
 
-    Public Function IsFeeStructureNameUsed(feeStructureNameToCheck As String, feeStructureIdToExclude As Integer) As Boolean
-        Return IsUsed("FeeStructure", "FeeStructureName", feeStructureNameToCheck, feeStructureIdToExclude)
+    Public Function IsFeeStructureNameUsed(name As String, idToExclude As Integer) As Boolean
+        Return IsUsed("FeeStructure", "FeeStructureName", name, idToExclude)
     End Function
 
     Public Function IsFeeStructureAssociatedWithDepartmentInstruments(feeStructureId As Integer) As Boolean
         Return Exists("SELECT 1 FROM DepartmentInstrument WHERE FeeStructureId = @feeStructureId", New With {feeStructureId})
     End Function
 
-    ''' <summary>
-    ''' Refused while a department instrument uses the structure; else the structure and its items go.
-    ''' </summary>
+    ''' <summary>Refused while a department instrument uses the structure; else the structure and its items go.</summary>
     Public Function DeleteFeeStructure(feeStructureId As Integer) As DeleteFeeStructureValidationResult
         Dim returnValue As New DeleteFeeStructureValidationResult
         If IsFeeStructureAssociatedWithDepartmentInstruments(feeStructureId) Then
@@ -99,9 +91,8 @@ Public Class ReceiptProcessor
         Return Query(Of FeeItemEntity)("SELECT * FROM FeeItem WHERE FeeStructureId = @feeStructureId ORDER BY FeeItemName", New With {feeStructureId})
     End Function
 
-    Public Function IsFeeItemNameUsedWithinFeeStructure(feeItemNameToCheck As String, feeItemIdToExclude As Integer, feeStructureId As Integer) As Boolean
-        Return Exists("SELECT 1 FROM FeeItem WHERE FeeItemName = @feeItemNameToCheck COLLATE NOCASE AND FeeItemId <> @feeItemIdToExclude
-            AND FeeStructureId = @feeStructureId", New With {feeItemNameToCheck, feeItemIdToExclude, feeStructureId})
+    Public Function IsFeeItemNameUsedWithinFeeStructure(name As String, idToExclude As Integer, feeStructureId As Integer) As Boolean
+        Return Exists("SELECT 1 FROM FeeItem WHERE FeeItemName = @name COLLATE NOCASE AND FeeItemId <> @idToExclude AND FeeStructureId = @feeStructureId", New With {name, idToExclude, feeStructureId})
     End Function
 
     Public Sub UpdateFeeItemActiveStatus(feeItemId As Integer, isActive As Boolean)
@@ -109,12 +100,8 @@ Public Class ReceiptProcessor
     End Sub
 
     Public Sub DeleteFeeItem(feeItemId As Integer)
-        Execute("DELETE FROM FeeItem WHERE FeeItemId = @feeItemId", New With {feeItemId})
+        Delete("FeeItem", feeItemId)
     End Sub
-
-#End Region
-
-#Region " Fee Inputs, Export and Import "
 
     Public Sub SaveFeeInput(feeInput As FeeInput)
         feeInput.FeeInputId = Save("FeeInput", feeInput.FeeInputId, feeInput, "FeeInputCode", "FeeInputName", "CustomFieldId")
@@ -129,12 +116,12 @@ Public Class ReceiptProcessor
             New SelectionCriteria With {.IncludeInitialEntry = includeInitialEntry})
     End Function
 
-    Public Function IsFeeInputCodeUsed(codeToCheck As String, feeInputIdToExclude As Integer) As Boolean
-        Return IsUsed("FeeInput", "FeeInputCode", codeToCheck, feeInputIdToExclude)
+    Public Function IsFeeInputCodeUsed(code As String, idToExclude As Integer) As Boolean
+        Return IsUsed("FeeInput", "FeeInputCode", code, idToExclude)
     End Function
 
-    Public Function IsFeeInputNameUsed(feeInputNameToCheck As String, feeInputIdToExclude As Integer) As Boolean
-        Return IsUsed("FeeInput", "FeeInputName", feeInputNameToCheck, feeInputIdToExclude)
+    Public Function IsFeeInputNameUsed(name As String, idToExclude As Integer) As Boolean
+        Return IsUsed("FeeInput", "FeeInputName", name, idToExclude)
     End Function
 
     Public Function ConvertFeeInputCodeToName(feeInputCode As Char) As String
@@ -142,12 +129,10 @@ Public Class ReceiptProcessor
     End Function
 
     Public Sub DeleteFeeInput(feeInputId As Integer)
-        Execute("DELETE FROM FeeInput WHERE FeeInputId = @feeInputId", New With {feeInputId})
+        Delete("FeeInput", feeInputId)
     End Sub
 
-    ''' <summary>
-    ''' The fee inputs whose codes the items of the given structures use.
-    ''' </summary>
+    ''' <summary>The fee inputs whose codes the items of the given structures use.</summary>
     Public Function GetFeeInputsForExport(feeStructureIds As List(Of Integer)) As List(Of FeeInputExport)
         Return Query(Of FeeInputExport)("SELECT FeeInputCode, FeeInputName FROM FeeInput WHERE FeeInputCode IN
             (SELECT FeeInputCode FROM FeeItem WHERE FeeStructureId IN @feeStructureIds) ORDER BY FeeInputName", New With {feeStructureIds})
@@ -181,9 +166,7 @@ Public Class ReceiptProcessor
             feeInputsToAdd.Where(Function(i) missing.Contains(i.FeeInputCode)))
     End Sub
 
-    ''' <summary>
-    ''' Adds each structure and its items as new rows, and sets their new ids on them.
-    ''' </summary>
+    ''' <summary>Adds each structure and its items as new rows, and sets their new ids on them.</summary>
     Public Sub AddFeeStructureEntities(feeStructureEntities As List(Of FeeStructureEntity))
         For Each feeStructure In feeStructureEntities
             feeStructure.FeeStructureId = Save("FeeStructure", 0, feeStructure, "FeeStructureName")
@@ -193,10 +176,6 @@ Public Class ReceiptProcessor
             Next
         Next
     End Sub
-
-#End Region
-
-#Region " Payment Types "
 
     Public Sub SavePaymentType(paymentType As PaymentType)
         paymentType.PaymentTypeId = Save("PaymentType", paymentType.PaymentTypeId, paymentType, "PaymentTypeName", "IsCash", "IsRefund",
@@ -211,24 +190,20 @@ Public Class ReceiptProcessor
         Return ForSelection("SELECT PaymentTypeId AS Id, PaymentTypeName AS Text" & PaymentTypeFilter, criteria)
     End Function
 
-    Public Function IsPaymentTypeNameUsed(paymentTypeNameToCheck As String, paymentTypeIDToExclude As Integer) As Boolean
-        Return IsUsed("PaymentType", "PaymentTypeName", paymentTypeNameToCheck, paymentTypeIDToExclude)
+    Public Function IsPaymentTypeNameUsed(name As String, idToExclude As Integer) As Boolean
+        Return IsUsed("PaymentType", "PaymentTypeName", name, idToExclude)
     End Function
 
     Public Function IsReferenceRequiredForPaymentType(paymentTypeId As Integer) As Boolean
         Return Exists("SELECT 1 FROM PaymentType WHERE PaymentTypeId = @paymentTypeId AND IsReferenceRequired", New With {paymentTypeId})
     End Function
 
-    ''' <summary>
-    ''' 0 when no payment type is flagged as cash.
-    ''' </summary>
+    ''' <summary>0 when no payment type is flagged as cash.</summary>
     Public Function GetCashPaymentTypeID() As Integer
         Return Scalar(Of Integer)("SELECT COALESCE(MIN(PaymentTypeId), 0) FROM PaymentType WHERE IsCash")
     End Function
 
-    ''' <summary>
-    ''' True when a payment type other than the given one holds the flag; the same for the next.
-    ''' </summary>
+    ''' <summary>True when a payment type other than the given one holds the flag; the same for the next.</summary>
     Public Function DoPaymentTypesHaveDefaultRefundTypeSet(paymentTypeId As Integer) As Boolean
         Return Exists("SELECT 1 FROM PaymentType WHERE IsDefaultRefund AND PaymentTypeId <> @paymentTypeId", New With {paymentTypeId})
     End Function
@@ -250,13 +225,9 @@ Public Class ReceiptProcessor
         If Exists("SELECT 1 FROM Receipt WHERE PaymentTypeId = @paymentTypeId", param) Then
             returnValue.Add(New ValidationItem With {.Message = "Receipts use the payment type."})
         End If
-        If returnValue.Count = 0 Then Execute("DELETE FROM PaymentType WHERE PaymentTypeId = @paymentTypeId", param)
+        If returnValue.Count = 0 Then Delete("PaymentType", paymentTypeId)
         Return returnValue
     End Function
-
-#End Region
-
-#Region " Receipt Adjustment Types and Receipt Types "
 
     Public Sub SaveReceiptAdjustmentType(receiptAdjustmentType As ReceiptAdjustmentType)
         receiptAdjustmentType.ReceiptAdjustmentTypeId = Save("ReceiptAdjustmentType", receiptAdjustmentType.ReceiptAdjustmentTypeId,
@@ -271,8 +242,8 @@ Public Class ReceiptProcessor
         Return ForSelection("SELECT ReceiptAdjustmentTypeId AS Id, AdjustmentTypeName AS Text FROM ReceiptAdjustmentType ORDER BY Text", criteria)
     End Function
 
-    Public Function IsReceiptAdjustmentTypeNameUsed(adjustmentTypeNameToCheck As String, adjustmentTypeIDToExclude As Integer) As Boolean
-        Return IsUsed("ReceiptAdjustmentType", "AdjustmentTypeName", adjustmentTypeNameToCheck, adjustmentTypeIDToExclude)
+    Public Function IsReceiptAdjustmentTypeNameUsed(name As String, idToExclude As Integer) As Boolean
+        Return IsUsed("ReceiptAdjustmentType", "AdjustmentTypeName", name, idToExclude)
     End Function
 
     Public Function IsRevenueAccountSetupForAdjustmentType(adjustmentTypeId As Integer) As Boolean
@@ -281,7 +252,7 @@ Public Class ReceiptProcessor
     End Function
 
     Public Sub DeleteReceiptAdjustmentType(receiptAdjustmentTypeId As Integer)
-        Execute("DELETE FROM ReceiptAdjustmentType WHERE ReceiptAdjustmentTypeId = @receiptAdjustmentTypeId", New With {receiptAdjustmentTypeId})
+        Delete("ReceiptAdjustmentType", receiptAdjustmentTypeId)
     End Sub
 
     Public Function GetReceiptTypes(includeBlankEntryFirst As Boolean) As List(Of String)
@@ -289,10 +260,6 @@ Public Class ReceiptProcessor
         If includeBlankEntryFirst Then returnValue.Insert(0, "")
         Return returnValue
     End Function
-
-#End Region
-
-#Region " Receipt Adjustments and Voids "
 
     ''' <summary>
     ''' Stores the adjustment receipt with the user and workstation, and one transaction of its
@@ -339,14 +306,10 @@ Public Class ReceiptProcessor
             LEFT JOIN RevenueAccount a ON a.AccountId = t.AccountId WHERE t.ReceiptId = @receiptId ORDER BY t.TransactionId", New With {receiptId})
     End Function
 
-    ''' <summary>
-    ''' Makes the receipt and its transactions void, with the user and the reason.
-    ''' </summary>
+    ''' <summary>Makes the receipt and its transactions void, with the user and the reason.</summary>
     Public Sub VoidAdjustmentAndRelatedTransactions(args As VoidAdjustmentArgs)
         Execute("UPDATE Receipt SET IsVoid = 1, VoidUserId = @UserId, VoidReason = @VoidReason WHERE ReceiptId = @ReceiptId;
             UPDATE ReceiptTransaction SET IsVoid = 1 WHERE ReceiptId = @ReceiptId", args)
     End Sub
-
-#End Region
 
 End Class
