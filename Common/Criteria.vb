@@ -17,9 +17,7 @@ Namespace Criteria
         Public Property RaceDescription As String
     End Class
 
-    ''' <summary>
-    ''' With IncludeInitialEntry, a selection list is headed by an entry of Id 0 and this text.
-    ''' </summary>
+    ''' <summary>With IncludeInitialEntry, a selection list is headed by an entry of Id 0 and this text.</summary>
     Public Class SelectionCriteria
         Public Property IncludeInitialEntry As Boolean
         Public Property InitialEntryText As String

@@ -1,8 +1,6 @@
 Namespace Enums
 
-    ''' <summary>
-    ''' A member's value is the StateId of its MarriageState row.
-    ''' </summary>
+    ''' <summary>A member's value is the StateId of its MarriageState row.</summary>
     Public Enum MarriageStates
         None = 0
         Texas = 1

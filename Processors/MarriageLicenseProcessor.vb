@@ -37,9 +37,7 @@ Public Class MarriageLicenseProcessor
             OR (@MarriageRaceId IS NULL AND RaceDescription = @RaceDescription COLLATE NOCASE)", criteria).FirstOrDefault()
     End Function
 
-    ''' <summary>
-    ''' The state whose abbreviation or name is the given text, ignoring case; None when none fits.
-    ''' </summary>
+    ''' <summary>The state whose abbreviation or name is the given text, ignoring case; None when none fits.</summary>
     Public Function GetMarriageStateFromString(stateString As String) As MarriageStates
         Return CType(Query(Of Integer)("SELECT StateId FROM MarriageState WHERE StateAbbreviation = @stateString COLLATE NOCASE
             OR StateName = @stateString COLLATE NOCASE", New With {stateString}).FirstOrDefault(), MarriageStates)
@@ -49,9 +47,7 @@ Public Class MarriageLicenseProcessor
         Return Exists("SELECT 1 FROM MarriageLicense WHERE MasterControlNumber = @masterControlNumber", New With {masterControlNumber})
     End Function
 
-    ''' <summary>
-    ''' Stores IsRequired of each given field entry.
-    ''' </summary>
+    ''' <summary>Stores IsRequired of each given field entry.</summary>
     Public Sub UpdateMarriageLicenseSettings(marriageStateFieldEntities As List(Of MarriageStateFieldEntity))
         Execute("UPDATE MarriageStateField SET IsRequired = @IsRequired WHERE MarriageStateFieldId = @MarriageStateFieldId", marriageStateFieldEntities)
     End Sub

@@ -40,9 +40,7 @@ Public MustInherit Class ProcessorBase
         Return Scalar(Of Boolean)("SELECT EXISTS (" & sql & ")", param)
     End Function
 
-    ''' <summary>
-    ''' Runs an INSERT and returns the id of the new row.
-    ''' </summary>
+    ''' <summary>Runs an INSERT and returns the id of the new row.</summary>
     Protected Function Insert(sql As String, param As Object) As Long
         Return Scalar(Of Long)(sql & "; SELECT last_insert_rowid()", param)
     End Function
