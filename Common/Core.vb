@@ -1,6 +1,5 @@
 Namespace Core
 
-    ''' <summary>Argument guards. Each throws an ArgumentException kind that names the argument.</summary>
     Public Class Argument
 
         Public Shared Sub IsNotNull(value As Object, name As String)

@@ -67,7 +67,6 @@ Namespace POCO
         Public Property Message As String
     End Class
 
-    ''' <summary>WasDeleted is False when the delete was refused; ValidationItems then say why.</summary>
     Public Class DeleteFeeStructureValidationResult
         Public Property WasDeleted As Boolean
         Public Property ValidationItems As New List(Of ValidationItem)

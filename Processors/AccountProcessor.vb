@@ -9,10 +9,6 @@ Public Class AccountProcessor
         MyBase.New(connectionString)
     End Sub
 
-    ''' <summary>
-    ''' The revenue accounts of the criteria's type (all types when it has none), leaving out the
-    ''' inactive ones unless IncludeInactive.
-    ''' </summary>
     Public Function GetAccountsForSelection(criteria As AccountCriteria) As List(Of SelectionItem)
         Return ForSelection("SELECT AccountId AS Id, AccountName AS Text FROM RevenueAccount WHERE (@IncludeInactive OR IsActive)
             AND (@RevenueAccountTypeFilter IS NULL OR AccountType = @RevenueAccountTypeFilter) ORDER BY AccountName", criteria)

@@ -9,7 +9,6 @@ Public Class LegalsProcessor
         MyBase.New(connectionString)
     End Sub
 
-    ''' <summary>The cities sorted by name; their subdivisions are loaded only when asked for.</summary>
     Public Function GetCityEntities(includeSubdivisions As Boolean) As List(Of CityEntity)
         Dim returnValue = Query(Of CityEntity)("SELECT CityId, CityName FROM City ORDER BY CityName")
         If includeSubdivisions Then

@@ -47,7 +47,6 @@ Public Class MarriageLicenseProcessor
         Return Exists("SELECT 1 FROM MarriageLicense WHERE MasterControlNumber = @masterControlNumber", New With {masterControlNumber})
     End Function
 
-    ''' <summary>Stores IsRequired of each given field entry.</summary>
     Public Sub UpdateMarriageLicenseSettings(marriageStateFieldEntities As List(Of MarriageStateFieldEntity))
         Execute("UPDATE MarriageStateField SET IsRequired = @IsRequired WHERE MarriageStateFieldId = @MarriageStateFieldId", marriageStateFieldEntities)
     End Sub

@@ -1,7 +1,4 @@
-''' <summary>
-''' Holds the connection string of the records database (a SQLite file made from Schema.sql) and
-''' the data helpers that every processor uses.
-''' </summary>
+''' <summary>The connection string and the data helpers that every processor uses.</summary>
 Public MustInherit Class ProcessorBase
 
     Public Const DefaultConnectionString As String = "Data Source=Records.db"
@@ -40,15 +37,11 @@ Public MustInherit Class ProcessorBase
         Return Scalar(Of Boolean)("SELECT EXISTS (" & sql & ")", param)
     End Function
 
-    ''' <summary>Runs an INSERT and returns the id of the new row.</summary>
     Protected Function Insert(sql As String, param As Object) As Long
         Return Scalar(Of Long)(sql & "; SELECT last_insert_rowid()", param)
     End Function
 
-    ''' <summary>
-    ''' The query's Id and Text rows, with the criteria as parameters; headed by an entry of Id 0
-    ''' when the criteria asks for one.
-    ''' </summary>
+    ''' <summary>The query's Id and Text rows, headed by an entry of Id 0 when the criteria asks.</summary>
     Protected Function ForSelection(sql As String, criteria As SelectionCriteria) As List(Of SelectionItem)
         Dim returnValue = Query(Of SelectionItem)(sql, criteria)
         If criteria.IncludeInitialEntry Then returnValue.Insert(0, New SelectionItem With {.Text = If(criteria.InitialEntryText, "")})

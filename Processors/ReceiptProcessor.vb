@@ -1,7 +1,3 @@
-''' <summary>
-''' Fee structures, fee items and inputs, payment and adjustment types, cash drawers, and receipt
-''' adjustments and their voids.
-''' </summary>
 Public Class ReceiptProcessor
     Inherits ProcessorBase
 
@@ -132,7 +128,6 @@ Public Class ReceiptProcessor
         Delete("FeeInput", feeInputId)
     End Sub
 
-    ''' <summary>The fee inputs whose codes the items of the given structures use.</summary>
     Public Function GetFeeInputsForExport(feeStructureIds As List(Of Integer)) As List(Of FeeInputExport)
         Return Query(Of FeeInputExport)("SELECT FeeInputCode, FeeInputName FROM FeeInput WHERE FeeInputCode IN
             (SELECT FeeInputCode FROM FeeItem WHERE FeeStructureId IN @feeStructureIds) ORDER BY FeeInputName", New With {feeStructureIds})
@@ -146,10 +141,6 @@ Public Class ReceiptProcessor
         Return returnValue
     End Function
 
-    ''' <summary>
-    ''' The given names that a fee structure has; GetUnmatchedFeeInputs gives the given codes that no
-    ''' fee input has. Both ignore case.
-    ''' </summary>
     Public Function GetMatchingFeeStructures(feeStructureNamesToFind As List(Of String)) As List(Of String)
         Dim names = Query(Of String)("SELECT FeeStructureName FROM FeeStructure")
         Return feeStructureNamesToFind.Where(Function(n) names.Contains(n, StringComparer.OrdinalIgnoreCase)).ToList()
@@ -166,7 +157,6 @@ Public Class ReceiptProcessor
             feeInputsToAdd.Where(Function(i) missing.Contains(i.FeeInputCode)))
     End Sub
 
-    ''' <summary>Adds each structure and its items as new rows, and sets their new ids on them.</summary>
     Public Sub AddFeeStructureEntities(feeStructureEntities As List(Of FeeStructureEntity))
         For Each feeStructure In feeStructureEntities
             feeStructure.FeeStructureId = Save("FeeStructure", 0, feeStructure, "FeeStructureName")
@@ -198,7 +188,6 @@ Public Class ReceiptProcessor
         Return Exists("SELECT 1 FROM PaymentType WHERE PaymentTypeId = @paymentTypeId AND IsReferenceRequired", New With {paymentTypeId})
     End Function
 
-    ''' <summary>0 when no payment type is flagged as cash.</summary>
     Public Function GetCashPaymentTypeID() As Integer
         Return Scalar(Of Integer)("SELECT COALESCE(MIN(PaymentTypeId), 0) FROM PaymentType WHERE IsCash")
     End Function
@@ -212,10 +201,7 @@ Public Class ReceiptProcessor
         Return Exists("SELECT 1 FROM PaymentType WHERE IsNonChargeDefault AND PaymentTypeId <> @paymentTypeId", New With {paymentTypeId})
     End Function
 
-    ''' <summary>
-    ''' Refused while an adjustment type or a receipt names the payment type; the list says why, and
-    ''' is empty when the payment type was deleted.
-    ''' </summary>
+    ''' <summary>Refused while an adjustment type or a receipt names the payment type; the list says why.</summary>
     Public Function DeletePaymentType(paymentTypeId As Integer) As List(Of ValidationItem)
         Dim returnValue As New List(Of ValidationItem)
         Dim param = New With {paymentTypeId}
@@ -261,10 +247,7 @@ Public Class ReceiptProcessor
         Return returnValue
     End Function
 
-    ''' <summary>
-    ''' Stores the adjustment receipt with the user and workstation, and one transaction of its
-    ''' amount for the adjustment type's revenue account. Sets the new receipt id on the adjustment.
-    ''' </summary>
+    ''' <summary>Stores the receipt and one transaction of its amount for the type's revenue account.</summary>
     Public Sub SaveReceiptAdjustment(adjustment As AdjustmentReceipt, userId As Integer, workstation As String)
         adjustment.UserId = userId
         adjustment.Workstation = workstation
@@ -287,10 +270,6 @@ Public Class ReceiptProcessor
         Return GetAdjustmentReceipt(receiptId)
     End Function
 
-    ''' <summary>
-    ''' The non-void adjustments dated within the criteria: their sum here, one item per revenue
-    ''' account in the summary below.
-    ''' </summary>
     Public Function GetAdjustmentTotal(criteria As TransactionCriteria) As Decimal
         Return Scalar(Of Decimal)("SELECT COALESCE(SUM(r.Amount), 0) FROM Receipt r" & AdjustmentFilter, criteria)
     End Function
@@ -306,7 +285,6 @@ Public Class ReceiptProcessor
             LEFT JOIN RevenueAccount a ON a.AccountId = t.AccountId WHERE t.ReceiptId = @receiptId ORDER BY t.TransactionId", New With {receiptId})
     End Function
 
-    ''' <summary>Makes the receipt and its transactions void, with the user and the reason.</summary>
     Public Sub VoidAdjustmentAndRelatedTransactions(args As VoidAdjustmentArgs)
         Execute("UPDATE Receipt SET IsVoid = 1, VoidUserId = @UserId, VoidReason = @VoidReason WHERE ReceiptId = @ReceiptId;
             UPDATE ReceiptTransaction SET IsVoid = 1 WHERE ReceiptId = @ReceiptId", args)
