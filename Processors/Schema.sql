@@ -1,5 +1,5 @@
--- The records database's tables; run once on a new SQLite file. Column names equal the members of
--- the DocuProCommon classes, so that rows map onto them.
+-- The records database's tables on SQLite, which stands in for the original database server; run once
+-- on a new file. Column names equal the members of the DocuProCommon classes, so rows map onto them.
 CREATE TABLE City (CityId INTEGER PRIMARY KEY, CityName);
 CREATE TABLE Subdivision (SubdivisionId INTEGER PRIMARY KEY, CityId, SubdivisionName);
 CREATE TABLE Survey (SurveyId INTEGER PRIMARY KEY, SurveyName);
