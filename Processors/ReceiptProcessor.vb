@@ -2,6 +2,7 @@ Public Class ReceiptProcessor
     Inherits ProcessorBase
 
     Private Shared ReadOnly FeeItemColumns As String() = {"FeeStructureId", "FeeItemName", "FeeInputCode", "Amount", "IsActive"}
+    Private Const CashDrawerFilter As String = " FROM CashDrawer WHERE @IncludeInactive OR IsActive ORDER BY CashDrawerName"
     Private Const PaymentTypeFilter As String = " FROM PaymentType WHERE NOT @OnlyIncludeFlaggedAsRefund OR IsRefund ORDER BY PaymentTypeName"
     Private Const AdjustmentFilter As String = " WHERE r.ReceiptType = 'Adjustment' AND r.IsVoid = 0 AND r.ReceiptDate BETWEEN @StartDate AND @EndDate"
 
@@ -36,11 +37,11 @@ Public Class ReceiptProcessor
     End Sub
 
     Public Function GetCashDrawers(criteria As CashDrawerCriteria) As List(Of CashDrawer)
-        Return Query(Of CashDrawer)("SELECT * FROM CashDrawer WHERE @IncludeInactive OR IsActive ORDER BY CashDrawerName", criteria)
+        Return Query(Of CashDrawer)("SELECT *" & CashDrawerFilter, criteria)
     End Function
 
     Public Function GetCashDrawersForSelection(criteria As CashDrawerCriteria) As List(Of SelectionItem)
-        Return ForSelection("SELECT CashDrawerId AS Id, CashDrawerName AS Text FROM CashDrawer WHERE @IncludeInactive OR IsActive ORDER BY Text", criteria)
+        Return ForSelection("SELECT CashDrawerId AS Id, CashDrawerName AS Text" & CashDrawerFilter, criteria)
     End Function
 
     Public Function IsCashDrawerNameUsed(name As String, idToExclude As Integer) As Boolean
