@@ -69,8 +69,7 @@ Public Class MarriageLicenseService
         ElseIf Not criteria.EndReasonId.HasValue Then
             DocuProCommon.Core.Argument.IsNotNullOrWhiteSpace(criteria.EndReasonDescription, "criteria.EndReasonDescription")
         End If
-        Dim returnValue = _marriageLicenseProcessor.Value.GetMarriageEndReasonEntity(criteria)
-        Return returnValue
+        Return _marriageLicenseProcessor.Value.GetMarriageEndReasonEntity(criteria)
     End Function
 
     Public Function GetMarriageStateEntity(criteria As MarriageStateCriteria) As MarriageStateEntity
@@ -79,8 +78,7 @@ Public Class MarriageLicenseService
         ElseIf Not criteria.StateId.HasValue Then
             DocuProCommon.Core.Argument.IsNotNullOrWhiteSpace(criteria.StateAbbreviation, "criteria.StateAbbreviation")
         End If
-        Dim returnValue = _marriageLicenseProcessor.Value.GetMarriageStateEntity(criteria)
-        Return returnValue
+        Return _marriageLicenseProcessor.Value.GetMarriageStateEntity(criteria)
     End Function
 
     Public Function GetMarriageRaceEntity(criteria As MarriageRaceCriteria) As MarriageRaceEntity
@@ -89,8 +87,7 @@ Public Class MarriageLicenseService
         ElseIf Not criteria.MarriageRaceId.HasValue Then
             DocuProCommon.Core.Argument.IsNotNullOrWhiteSpace(criteria.RaceDescription, "criteria.RaceDescription")
         End If
-        Dim returnValue = _marriageLicenseProcessor.Value.GetMarriageRaceEntity(criteria)
-        Return returnValue
+        Return _marriageLicenseProcessor.Value.GetMarriageRaceEntity(criteria)
     End Function
 
     Public Function GetMarriageStateFromString(ByVal stateString As String) As MarriageStates
